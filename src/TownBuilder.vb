@@ -78,8 +78,8 @@ Module TownBuilder
             Console.WriteLine("Would you like to start Town Builder?")
             Console.WriteLine("Type Y or Yes, or any other letter for no. Or type Info, to learn about the current build and roadmap.")
             str_Selection = Console.ReadLine.ToUpper
-            If str_Selection = "Y" Then
-                Console.SetWindowSize(99, 48)
+            If str_Selection = "Y" Or str_Selection = "YES" Then
+                If OperatingSystem.IsWindows() Then Console.SetWindowSize(99, 48)
                 Console.Clear()
                 Delay(550)
 
@@ -735,13 +735,13 @@ Module TownBuilder
                                     ary_RoleList(0) += int_RandomEvent
                                 End If
                                 Console.Read()
+
+
+                            ElseIf int_Morale < 75 And int_Morale > 25 Then
+                                Console.WriteLine("The night passes peacefully....")
+                            Else
+                                Console.WriteLine("Some bad event should happen here. YOU SHOULDNT SEE THIS")
                             End If
-
-
-                        ElseIf int_Morale < 75 And int_Morale > 25 Then
-                            Console.WriteLine("The night passes peacefully....")
-                        Else
-                            Console.WriteLine("Some bad event should happen here. YOU SHOULDNT SEE THIS")
                         End If
 
                         If int_RandomEvent <= 100 And int_RandomEvent >= 85 Then
@@ -783,7 +783,7 @@ Module TownBuilder
             End If
 
             ' The Do loop above has no exit; a game ends only through Endgame, which ends the
-            ' process. So only answers other than Y reach here, and any answer but INFO quits.
+            ' process. So only answers other than Y or YES reach here, and any answer but INFO quits.
             If str_Selection <> "INFO" Then
                 Exit While
             End If
