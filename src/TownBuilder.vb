@@ -282,7 +282,7 @@ Module TownBuilder
                                         If int_RandomEvent = 1 Then
                                             Console.WriteLine("The event went horrible! You have only angered the people.")
                                             int_Morale = int_Morale / 2
-                                        ElseIf int_RandomEvent > 8 Then
+                                        ElseIf int_RandomEvent >= 8 Then
                                             Console.WriteLine("The event went spectacular m'lord! The people have been greatly satisfied!")
                                             int_Morale = int_Morale * 2
                                         Else
@@ -438,6 +438,7 @@ Module TownBuilder
                                         ' Unlock flags are read elsewhere as (flag + 1)
                                         ' multipliers, so 1 doubles the effect.
                                         ary_Unlockables(0) = 1
+                                        int_Research -= 350
                                     Else
                                         Console.WriteLine("Not enough research points m'lord.")
                                         Console.Read()
@@ -449,6 +450,7 @@ Module TownBuilder
                                     If int_Research >= 425 Then
                                         Console.WriteLine("Great investment m'lord.")
                                         ary_Unlockables(1) = 1
+                                        int_Research -= 425
                                     Else
                                         Console.WriteLine("Not enough research points m'lord.")
                                         Console.Read()
@@ -460,6 +462,7 @@ Module TownBuilder
                                     If int_Research >= 150 Then
                                         Console.WriteLine("Great investment m'lord.")
                                         ary_Unlockables(2) = 1
+                                        int_Research -= 150
                                     Else
                                         Console.WriteLine("Not enough research points m'lord.")
                                         Console.Read()
@@ -471,6 +474,7 @@ Module TownBuilder
                                     If int_Research >= 75 Then
                                         Console.WriteLine("Great investment m'lord.")
                                         ary_Unlockables(3) = 1
+                                        int_Research -= 75
                                     Else
                                         Console.WriteLine("Not enough research points m'lord.")
                                         Console.Read()
@@ -482,6 +486,7 @@ Module TownBuilder
                                     If int_Research >= 500 Then
                                         Console.WriteLine("Great investment m'lord.")
                                         ary_Unlockables(4) = 1
+                                        int_Research -= 500
                                     Else
                                         Console.WriteLine("Not enough research points m'lord.")
                                         Console.Read()
@@ -590,6 +595,7 @@ Module TownBuilder
                         ary_RoleList(0) = ary_RoleList(5) + ary_RoleList(0)
                         ary_RoleList(5) = 0
                         int_WeeklyResearch = 0
+                        int_doubleResearch = 0
                         int_Day = 1
                         int_Week += 1
                         ' Each tavern adds one villager per week, or two once BETTER TAVERNS is
@@ -713,7 +719,7 @@ Module TownBuilder
 
                         If int_RandomEvent <= 84 And int_RandomEvent >= 76 Then
                             Randomize()
-                            int_RandomEvent = Math.Floor(1 * Rnd()) + 1
+                            int_RandomEvent = Math.Floor(3 * Rnd()) + 1
                             If int_Morale >= 75 Then
                                 If int_RandomEvent = 1 Then 'This makes the player money
                                     Console.WriteLine("A local philanthropist gives you a gift of gold...")
@@ -749,9 +755,12 @@ Module TownBuilder
                                 Console.WriteLine("Some of the citizens have brought it upon themselves to help out the homeless.")
 
                                 Randomize()
-                                ' This removes 1 to 3 homeless.
+                                ' This removes 1 to 3 homeless, but no more than there are.
                                 int_RandomEvent = Math.Floor(3 * Rnd()) + 1
                                 ary_RoleList(4) -= int_RandomEvent
+                                If ary_RoleList(4) < 0 Then
+                                    ary_RoleList(4) = 0
+                                End If
                                 Console.Read()
                             Else
                                 Console.WriteLine("The night passes peacefully....")
@@ -1088,7 +1097,7 @@ Module TownBuilder
             Console.WriteLine("How many do you wish to sell m'lord?")
             str_Selection = Console.ReadLine
             If IsNumeric(str_Selection) Then
-                If CDbl(str_Selection) > 0 And str_Selection Then
+                If CDbl(str_Selection) > 0 And CDbl(str_Selection) <= Building And str_Selection Then
                     int_EnteredAmount = str_Selection
                     int_money = int_money + (int_EnteredAmount * MoneyAmount)
                     int_FunctionResult = Building - int_EnteredAmount

@@ -125,11 +125,12 @@ Public Class GameTests
 
     <Fact>
     Sub SellingPaysAndSendsSurplusWorkersBack()
-        ' 3 farms and 7 farmers; selling 2 farms leaves room for 5.
-        Dim printed = Town("N", "1|4|3|8|4|3|7|6|2|4|2|1|x||7|3||4|6")
+        ' 3 farms and 7 farmers; selling 2 farms leaves room for 5. No tavern is owned, so selling 3 is refused.
+        Dim printed = Town("N", "1|4|3|8|4|3|7|6|2|4|2|1|x||1|3|7|3||4|6")
         Assert.Contains("Please Enter Numbers only m'lord....", printed)
         Assert.Contains("Farms : 1. You have 5 villagers assigned to them.", printed)
         Assert.Contains("Gold : 1760", printed)
+        Assert.Contains("Taverns : 0", printed)
         Assert.Contains("You have 2 unassigned villagers.", printed)
     End Sub
 
@@ -161,6 +162,7 @@ Public Class GameTests
         Assert.Contains("Not enough research points m'lord.", printed)
         Assert.Contains("You have 80 research m'lord.", printed)
         Assert.Contains("Great investment m'lord.", printed)
+        Assert.Contains("You have 5 research m'lord.", printed)
         Assert.Contains("BETTER SCHOOLS UNLOCKED*", printed)
     End Sub
 
