@@ -10,7 +10,7 @@ Module TownBuilder
     'These two work together when retrieving data from the console. THey aid in completing tasks.
     Property str_Selection As String = "" 'This is what is being collected from the console
     ''' <summary>
-    ''' Shared by every menu. It holds the last menu choice, and AssignBuySell also puts typed
+    ''' Shared by every menu. It holds the last menu choice, and AssignRoles also puts typed
     ''' amounts here, so readers must expect resets to 0.
     ''' </summary>
     Property dec_selection As Decimal = 0 'This is what we use to make sure that the input is always a number so we can easily manipulate it.
@@ -32,7 +32,7 @@ Module TownBuilder
     Property int_Farms As Integer = 0
     Property int_RandomEvent As Integer = 0 'This is to assign an integer value to random events
     ''' <summary>
-    ''' The return channel for BuyBuyMenu and SellBuyMenu; read it right after the call.
+    ''' The return channel for BuyBuildings and SellBuildings; read it right after the call.
     ''' </summary>
     Property int_FunctionResult As Integer = 0 'This tells functions if they're needed or not.
     Property int_Schools As Integer = 0 'This assigns the school value m'lord.
@@ -237,22 +237,22 @@ Module TownBuilder
                                 ' choice does not match. Each call must therefore be followed at
                                 ' once by its write-back, or the shared variable carries the
                                 ' previous building's count.
-                                BuyBuyMenu(1, int_Taverns, 200)
+                                BuyBuildings(1, int_Taverns, 200)
                                 int_Taverns = int_FunctionResult
 
-                                BuyBuyMenu(2, int_CoalMines, 150)
+                                BuyBuildings(2, int_CoalMines, 150)
                                 int_CoalMines = int_FunctionResult
 
-                                BuyBuyMenu(3, int_GuardPosts, 250)
+                                BuyBuildings(3, int_GuardPosts, 250)
                                 int_GuardPosts = int_FunctionResult
 
-                                BuyBuyMenu(4, int_Farms, 200)
+                                BuyBuildings(4, int_Farms, 200)
                                 int_Farms = int_FunctionResult
 
-                                BuyBuyMenu(5, int_Schools, ((int_Schools + 1) * 350))
+                                BuyBuildings(5, int_Schools, ((int_Schools + 1) * 350))
                                 int_Schools = int_FunctionResult
 
-                                BuyBuyMenu(7, int_Tents, 350)
+                                BuyBuildings(7, int_Tents, 350)
                                 int_Tents = int_FunctionResult
 
                                 If dec_selection = 6 Then
@@ -322,22 +322,22 @@ Module TownBuilder
                                 Console.WriteLine("7. Leave")
                                 TakeInput(7)
 
-                                SellBuyMenu(1, 1, 0, int_Taverns, 0, 180)
+                                SellBuildings(1, 1, 0, int_Taverns, 0, 180)
                                 int_Taverns = int_FunctionResult
 
-                                SellBuyMenu(2, 0, 1, int_CoalMines, 4, 135)
+                                SellBuildings(2, 0, 1, int_CoalMines, 4, 135)
                                 int_CoalMines = int_FunctionResult
 
-                                SellBuyMenu(3, 0, 2, int_GuardPosts, 3, 225)
+                                SellBuildings(3, 0, 2, int_GuardPosts, 3, 225)
                                 int_GuardPosts = int_FunctionResult
 
-                                SellBuyMenu(4, 0, 3, int_Farms, 5, 180)
+                                SellBuildings(4, 0, 3, int_Farms, 5, 180)
                                 int_Farms = int_FunctionResult
 
-                                SellBuyMenu(5, 0, 5, int_Schools, 25, 200)
+                                SellBuildings(5, 0, 5, int_Schools, 25, 200)
                                 int_Schools = int_FunctionResult
 
-                                SellBuyMenu(6, 0, 6, int_Tents, 2, 315)
+                                SellBuildings(6, 0, 6, int_Tents, 2, 315)
                                 int_Tents = int_FunctionResult
 
                             End While
@@ -399,13 +399,13 @@ Module TownBuilder
                                 Console.WriteLine("6. Leave")
                                 TakeInput(6)
 
-                                AssignBuySell(1, 1, int_CoalMines, 4, 0)
-                                AssignBuySell(2, 2, int_GuardPosts, 3, 0)
-                                AssignBuySell(3, 3, int_Farms, 5, 0)
+                                AssignRoles(1, 1, int_CoalMines, 4, 0)
+                                AssignRoles(2, 2, int_GuardPosts, 3, 0)
+                                AssignRoles(3, 3, int_Farms, 5, 0)
                                 ' Scholars (unasignable 1) cannot be unassigned here; they return
                                 ' only at the weekly rollover.
-                                AssignBuySell(4, 5, int_Schools, 25, 1)
-                                AssignBuySell(5, 6, int_Tents, 2, 0)
+                                AssignRoles(4, 5, int_Schools, 25, 1)
+                                AssignRoles(5, 6, int_Tents, 2, 0)
                             End While
                             Continue Do
                         End If
@@ -1054,7 +1054,7 @@ Module TownBuilder
     ''' BuildingMax. Negative amounts unassign unless unasignable is 1. 0 changes nothing, and
     ''' non-numeric input is ignored.
     ''' </summary>
-    Public Function AssignBuySell(decselect As Integer, arrayValue As Integer, Building As Integer, BuildingMax As Integer, unasignable As Integer)
+    Public Function AssignRoles(decselect As Integer, arrayValue As Integer, Building As Integer, BuildingMax As Integer, unasignable As Integer)
 
         If dec_selection = decselect Then
             ' Zeroed first so that non-numeric input leaves nothing for the later calls to match.
@@ -1092,7 +1092,7 @@ Module TownBuilder
     ''' int_FunctionResult. arraynumber is the role slot and BuildingMax the workers per building.
     ''' ExcludeArray 1 skips the worker step and is passed for taverns, which have no role slot.
     ''' </summary>
-    Public Function SellBuyMenu(decselect As Integer, ExcludeArray As Integer?, arraynumber As Integer, Building As Integer, BuildingMax As Integer, MoneyAmount As Integer) As Integer
+    Public Function SellBuildings(decselect As Integer, ExcludeArray As Integer?, arraynumber As Integer, Building As Integer, BuildingMax As Integer, MoneyAmount As Integer) As Integer
         If dec_selection = decselect Then
             Console.WriteLine("How many do you wish to sell m'lord?")
             str_Selection = Console.ReadLine
@@ -1131,7 +1131,7 @@ Module TownBuilder
     ''' Building plus the amount when the amount is positive and gold covers amount * MoneyAmount,
     ''' otherwise Building unchanged.
     ''' </summary>
-    Public Function BuyBuyMenu(decselect As Integer, Building As Integer, MoneyAmount As Integer)
+    Public Function BuyBuildings(decselect As Integer, Building As Integer, MoneyAmount As Integer)
         If dec_selection = decselect Then
             Console.WriteLine("How many do you wish to buy m'lord?")
             str_Selection = Console.ReadLine
