@@ -849,15 +849,15 @@ Module TownBuilder
     End Sub
 
     ''' <summary>
-    ''' Amount picks the loss message: 1 overcrowding, 2 no gold, 3 lost attack, 4 too many
+    ''' Reason picks the loss message: 1 overcrowding, 2 no gold, 3 lost attack, 4 too many
     ''' homeless, 5 no villagers, 6 low morale. It then prints the score and ends the process with
     ''' End, so it never returns to the caller.
     ''' </summary>
-    Public Function Endgame(Amount As Integer)
+    Public Function Endgame(Reason As Integer)
         Console.BackgroundColor = ConsoleColor.Red
         Console.ForegroundColor = ConsoleColor.White
 
-        If Amount = 1 Then 'When the farmers have less than villages
+        If Reason = 1 Then 'When the farmers have less than villages
             Console.Clear()
             Console.WriteLine("Due to poor management of farms. When the farmers started to become homeless, they rebelled. You have been overthrown.")
             Console.WriteLine("The End")
@@ -865,7 +865,7 @@ Module TownBuilder
         End If
 
         'This happens when you go broke.
-        If Amount = 2 Then
+        If Reason = 2 Then
             Console.Clear()
             Console.WriteLine("Due to poor management of money, the villagers have seized the opportunity to dethrone you.")
             Console.WriteLine("The End")
@@ -873,7 +873,7 @@ Module TownBuilder
         End If
 
         'This happens when you get attacked and lose.
-        If Amount = 3 Then
+        If Reason = 3 Then
             Console.Clear()
             Console.WriteLine("The attackers have won... You have been executed.")
             Console.WriteLine("The End")
@@ -882,7 +882,7 @@ Module TownBuilder
         End If
 
         'This happens when you have too many homeless
-        If Amount = 4 Then
+        If Reason = 4 Then
             Console.Clear()
             Console.WriteLine("Due to the amount of Homeless, the villagers have petitioned for a change. The protests got so large that eventually you were dethroned.")
             Console.WriteLine("The End")
@@ -890,7 +890,7 @@ Module TownBuilder
         End If
 
         'This happens when you have no villages
-        If Amount = 5 Then
+        If Reason = 5 Then
             Console.Clear()
             Console.WriteLine("There is nobody left... You have no subjects to rule...")
             Console.WriteLine("The End")
@@ -898,7 +898,7 @@ Module TownBuilder
         End If
 
         'This happens when you go on your villigers.
-        If Amount = 6 Then
+        If Reason = 6 Then
             Console.Clear()
             Console.WriteLine("The people are fed up with your rule. You have been dethroned.")
             Console.WriteLine("The End")
@@ -1049,12 +1049,12 @@ Module TownBuilder
     End Function
 
     ''' <summary>
-    ''' Moves villagers between unassigned and role slot arrayValue when dec_selection equals
+    ''' Moves villagers between unassigned and role slot arraynumber when dec_selection equals
     ''' decselect. Positive amounts need enough unassigned villagers and must fit within Building *
     ''' BuildingMax. Negative amounts unassign unless unasignable is 1. 0 changes nothing, and
     ''' non-numeric input is ignored.
     ''' </summary>
-    Public Function AssignRoles(decselect As Integer, arrayValue As Integer, Building As Integer, BuildingMax As Integer, unasignable As Integer)
+    Public Function AssignRoles(decselect As Integer, arraynumber As Integer, Building As Integer, BuildingMax As Integer, unasignable As Integer)
 
         If dec_selection = decselect Then
             ' Zeroed first so that non-numeric input leaves nothing for the later calls to match.
@@ -1066,14 +1066,14 @@ Module TownBuilder
 
                 dec_selection = Math.Round(dec_selection)
                 'If the amount you want to assign is positive
-                If dec_selection >= 0 And dec_selection <= ary_RoleList(0) And ((dec_selection + ary_RoleList(arrayValue)) <= (Building * BuildingMax)) Then
+                If dec_selection >= 0 And dec_selection <= ary_RoleList(0) And ((dec_selection + ary_RoleList(arraynumber)) <= (Building * BuildingMax)) Then
                     ary_RoleList(0) -= dec_selection
-                    ary_RoleList(arrayValue) += dec_selection
+                    ary_RoleList(arraynumber) += dec_selection
 
                 End If
                 'If you want to unnasign
-                If dec_selection <= 0 And Math.Abs(dec_selection) <= ary_RoleList(arrayValue) And unasignable = 0 Then
-                    ary_RoleList(arrayValue) -= Math.Abs(dec_selection)
+                If dec_selection <= 0 And Math.Abs(dec_selection) <= ary_RoleList(arraynumber) And unasignable = 0 Then
+                    ary_RoleList(arraynumber) -= Math.Abs(dec_selection)
                     ary_RoleList(0) += Math.Abs(dec_selection)
                 End If
 
