@@ -1001,7 +1001,7 @@ Module TownBuilder
         int_EnteredAmount = 0
         str_SelectionGood = "Bad"
         While str_SelectionGood <> "Good"
-            str_Selection = CStr(0)
+            str_Selection = "0"
             str_Selection = Console.ReadLine
 
             If IsNumeric(str_Selection) Then
@@ -1009,7 +1009,7 @@ Module TownBuilder
                 dec_selection = CDec(str_Selection)
                 ' This accepts values strictly between 0.5 and Max + 0.5 and rounds half to even.
                 ' With Max 6: 0.6 becomes 1, 2.5 becomes 2, 6.4 becomes 6, and 6.5 is refused.
-                If CDbl(dec_selection) < (Max + 0.5) And CDbl(dec_selection) > 0.5 Then
+                If dec_selection < (Max + 0.5) And dec_selection > 0.5 Then
                     dec_selection = Math.Round(dec_selection)
                     str_SelectionGood = "Good"
 
@@ -1034,7 +1034,7 @@ Module TownBuilder
             int_EnteredAmount += 1
         End While
         str_SelectionGood = "Bad"
-        str_Selection = CStr(0)
+        str_Selection = "0"
     End Function
     ''' <summary>
     ''' Busy loop. i rises by 2 per pass (body plus Next), so it runs about ms * 500,000 passes, and
@@ -1042,8 +1042,7 @@ Module TownBuilder
     ''' </summary>
     Public Function Delay(ByVal ms As Long)
         Dim i As Long = 1
-        Dim x As Long = 1000000 * ms
-        For i = 1 To x
+        For i = 1 To 1000000 * ms
             i += 1
         Next i
     End Function
@@ -1092,12 +1091,12 @@ Module TownBuilder
     ''' int_FunctionResult. arraynumber is the role slot and BuildingMax the workers per building.
     ''' ExcludeArray 1 skips the worker step and is passed for taverns, which have no role slot.
     ''' </summary>
-    Public Function SellBuildings(decselect As Integer, ExcludeArray As Integer?, arraynumber As Integer, Building As Integer, BuildingMax As Integer, MoneyAmount As Integer) As Integer
+    Public Function SellBuildings(decselect As Integer, ExcludeArray As Integer, arraynumber As Integer, Building As Integer, BuildingMax As Integer, MoneyAmount As Integer) As Integer
         If dec_selection = decselect Then
             Console.WriteLine("How many do you wish to sell m'lord?")
             str_Selection = Console.ReadLine
             If IsNumeric(str_Selection) Then
-                If CDbl(str_Selection) > 0 And CDbl(str_Selection) <= Building And str_Selection Then
+                If CDbl(str_Selection) > 0 And CDbl(str_Selection) <= Building Then
                     int_EnteredAmount = str_Selection
                     int_money = int_money + (int_EnteredAmount * MoneyAmount)
                     int_FunctionResult = Building - int_EnteredAmount
